@@ -298,7 +298,7 @@ Public Class CAlroVikV2
 
             Dim fileEntries As String() = Directory.GetFiles(SrcString)
             For Each FilePath In fileEntries
-                i = FilePath.LastIndexOf("\")
+                i = FilePath.LastIndexOf(Path.DirectorySeparatorChar)
                 FileString = FilePath.Substring(i + 1)
                 ' File.Copy below does not overwrite, so an older copy on the media is removed
                 ' first.

@@ -25,7 +25,7 @@ Public Class MainForm
         Dim logfile As String = mods(0).FullyQualifiedName
         ' Keep everything up to and including the last backslash, so "E:\Updater.exe" becomes
         ' "E:\".
-        logfile = logfile.Substring(0, logfile.LastIndexOf("\"c) + 1)
+        logfile = logfile.Substring(0, logfile.LastIndexOf(Path.DirectorySeparatorChar) + 1)
         logfile = logfile & "\UpdaterCrashLog.txt"
 
         ' A failure to write the crash log is swallowed so that the Finally block still relaunches
@@ -120,12 +120,12 @@ Public Class MainForm
         SetSizes()
         ' Focus starts on "Don't Update Now", so pressing Enter straight away exits without
         ' changing anything.
-        hmlDontUpdate.Focus()
+        hmlDontUpdate.Select()
 
         ' The drive root is the folder holding the executable, including its trailing backslash.
         ' The directory and file constants below are appended to it without a separator.
         m_USBDriveRoot = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
-        m_USBDriveRoot = m_USBDriveRoot.Substring(0, m_USBDriveRoot.LastIndexOf("\"c) + 1)
+        m_USBDriveRoot = m_USBDriveRoot.Substring(0, m_USBDriveRoot.LastIndexOf(Path.DirectorySeparatorChar) + 1)
 
         updater = New CAlroVikV2(USBDriveRoot)
 
@@ -179,7 +179,7 @@ Public Class MainForm
         SizeMoveCheckBoxFont8Bold(checkSounds)
 
         SizeMoveControl(lstItems.Size, lstItems.Location)
-        lstItems.Font = Font8
+        lstItems.Font = TheFonts.Font8
 
 
     End Sub
@@ -389,7 +389,7 @@ Public Class MainForm
 
             hmlUpdate.Focus()
         ElseIf UpKey(e.KeyCode) Then
-            hmlDontUpdate.Focus()
+            hmlDontUpdate.Select()
 
         ElseIf DownKey(e.KeyCode) Then
             ' Down moves to the first enabled checkbox in screen order. If none are enabled, it
@@ -654,7 +654,7 @@ Public Class MainForm
             End If
 
         ElseIf DownKey(e.KeyCode) Then
-            hmlDontUpdate.Focus()
+            hmlDontUpdate.Select()
         End If
 
     End Sub

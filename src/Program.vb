@@ -86,9 +86,9 @@ Public Module Program
     End Function
     Public Sub UpdateLoop()
         ' Keeps the directory of the running module, with its trailing backslash. A path with no
-        ' backslash gives "", and the update is skipped.
+        ' directory separator gives "", and the update is skipped.
         Dim m_PrinoVikPath As String = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
-        m_PrinoVikPath = m_PrinoVikPath.Substring(0, m_PrinoVikPath.LastIndexOf("\") + 1)
+        m_PrinoVikPath = m_PrinoVikPath.Substring(0, m_PrinoVikPath.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
         If m_PrinoVikPath = "" Then
             Return
