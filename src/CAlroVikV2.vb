@@ -357,6 +357,10 @@ Public Class CAlroVikV2
             Thread.Sleep(100)
         End While
 
+        If Program.ShowMessageBox("Update", Temp) <> DialogResult.Yes Then
+            Return False
+        End If
+
 
         ' Logs are collected before anything is updated, whatever the check boxes say.
         GrabDebugLogs()
@@ -385,7 +389,7 @@ Public Class CAlroVikV2
             UpdateSounds()
         End If
 
-        ' Step results are not examined, so this always returns True.
+        ' Step results are not examined, so once the update is confirmed this returns True.
         Return True
     End Function
 

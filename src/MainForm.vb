@@ -249,9 +249,9 @@ Public Class MainForm
 
         End Try
 
-        ' The check runs before the add, so the list settles at MAX_LIST_ITEMS + 1 entries. For
-        ' example, with 51 items one is removed and one added, leaving 51.
-        If lstItems.Items.Count > MAX_LIST_ITEMS Then lstItems.Items.RemoveAt(0)
+        ' The check runs before the add, so the list settles at MAX_LIST_ITEMS entries. For
+        ' example, with 50 items one is removed and one added, leaving 50.
+        If lstItems.Items.Count >= MAX_LIST_ITEMS Then lstItems.Items.RemoveAt(0)
 
         lstItems.Items.Add(Item)
         ' Selecting the newest entry keeps it scrolled into view.
@@ -348,10 +348,10 @@ Public Class MainForm
     End Sub
 
     ''' <summary>
-    ''' Handles KeyDown. Up and Down wrap the menu, so Up from here reaches Update and Down from
+    ''' Handles KeyUp. Up and Down wrap the menu, so Up from here reaches Update and Down from
     ''' Update returns here.
     ''' </summary>
-    Private Sub hmlDontUpdate_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles hmlDontUpdate.KeyDown
+    Private Sub hmlDontUpdate_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles hmlDontUpdate.KeyUp
 
         If EnterKey(e.KeyCode) Then 'exit now without updating
             Application.Exit()
@@ -368,7 +368,7 @@ Public Class MainForm
 
         End If
     End Sub
-    Private Sub hmlSelectAll_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles hmlSelectAll.KeyDown
+    Private Sub hmlSelectAll_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles hmlSelectAll.KeyUp
 
 
         ' Select All ticks only enabled boxes and leaves boxes that are already ticked alone.
@@ -418,7 +418,7 @@ Public Class MainForm
     ''' Enter toggles the box. Up and Down move to the nearest enabled neighbour, falling back to
     ''' Select All above or Update below. The other checkbox handlers follow the same pattern.
     ''' </summary>
-    Private Sub checkSoftware_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkSoftware.KeyDown
+    Private Sub checkSoftware_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkSoftware.KeyUp
 
         If EnterKey(e.KeyCode) Then
             If checkSoftware.Checked = False Then
@@ -450,7 +450,7 @@ Public Class MainForm
         End If
 
     End Sub
-    Private Sub checkLanguages_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkLanguages.KeyDown
+    Private Sub checkLanguages_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkLanguages.KeyUp
 
         If EnterKey(e.KeyCode) Then
             If checkLanguages.Checked = False Then
@@ -484,7 +484,7 @@ Public Class MainForm
 
     End Sub
 
-    Private Sub checkMapData_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkMapData.KeyDown
+    Private Sub checkMapData_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkMapData.KeyUp
 
         If EnterKey(e.KeyCode) Then
             If checkMapData.Checked = False Then
@@ -518,7 +518,7 @@ Public Class MainForm
 
     End Sub
 
-    Private Sub checkWaypoints_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkWaypoints.KeyDown
+    Private Sub checkWaypoints_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkWaypoints.KeyUp
         If EnterKey(e.KeyCode) Then
             If checkWaypoints.Checked = False Then
                 checkWaypoints.Checked = True
@@ -553,7 +553,7 @@ Public Class MainForm
 
     End Sub
 
-    Private Sub checkAirspace_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkAirspace.KeyDown
+    Private Sub checkAirspace_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkAirspace.KeyUp
 
         If EnterKey(e.KeyCode) Then
             If checkAirspace.Checked = False Then
@@ -589,7 +589,7 @@ Public Class MainForm
 
     End Sub
 
-    Private Sub checkSounds_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkSounds.KeyDown
+    Private Sub checkSounds_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles checkSounds.KeyUp
 
         If EnterKey(e.KeyCode) Then
             If checkSounds.Checked = False Then
@@ -626,7 +626,7 @@ Public Class MainForm
     ''' Enter starts the update using the boxes ticked at that moment. Up searches backwards for the
     ''' last enabled checkbox, falling back to Select All.
     ''' </summary>
-    Private Sub hmlUpdate_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles hmlUpdate.KeyDown
+    Private Sub hmlUpdate_KeyUp(ByVal sender As System.Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles hmlUpdate.KeyUp
 
 
         If EnterKey(e.KeyCode) Then

@@ -99,6 +99,7 @@ Public Module Program
         ' exits at once with no message.
         If m_UpdaterObj.AlroVikProc() Then
             MainWindow.AddItem("Update Finshed")
+            Application.DoEvents()
             Thread.Sleep(5000)
             Application.Exit()
         Else
