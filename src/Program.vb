@@ -117,6 +117,9 @@ Public Module Program
 
     End Sub
     Public Sub Main()
+        ' Mono's WinForms hands exceptions from event handlers to ThreadException, not to the
+        ' AppDomain handler, so they are passed on to ErrorHandler here.
+        AddHandler Application.ThreadException, Sub(sender, e) MainWindow.ErrorHandler(sender, New UnhandledExceptionEventArgs(e.Exception, False))
         Application.Run(MainWindow)
 
     End Sub

@@ -11,7 +11,7 @@ Public Class MainFormTests
     ''' <summary>
     ''' Puts each package on the media, a folder where the name ends in "/", then starts the form.
     ''' </summary>
-    Private Function Start(ByVal ParamArray packages() As String) As MainForm
+    Private Sub PutOnMedia(ByVal ParamArray packages() As String)
         For Each package As String In packages
             If package.EndsWith("/") Then
                 Directory.CreateDirectory(Path.Combine(m_Media, package))
@@ -19,6 +19,10 @@ Public Class MainFormTests
                 File.WriteAllText(Path.Combine(m_Media, package), "")
             End If
         Next
+    End Sub
+
+    Private Function Start(ByVal ParamArray packages() As String) As MainForm
+        PutOnMedia(packages)
         m_Form = New MainForm
         m_Form.Show()
         Application.DoEvents()
@@ -31,8 +35,10 @@ Public Class MainFormTests
 
     Public Sub Dispose() Implements IDisposable.Dispose
         If Not m_Form.IsDisposed Then m_Form.Dispose()
-        File.Delete(Path.Combine(m_Media, "CN.exe"))
-        For Each folder As String In {"Languages", "Map Data", "Sounds"}
+        For Each made As String In {"CN.exe", "UpdateLog.txt", "UpdaterCrashLog.txt", "/SD Card/de"}
+            File.Delete(Path.Combine(m_Media, made))
+        Next
+        For Each folder As String In {"Languages", "Map Data", "Sounds", "Diagnostic Logs"}
             If Directory.Exists(Path.Combine(m_Media, folder)) Then Directory.Delete(Path.Combine(m_Media, folder), True)
         Next
     End Sub
@@ -91,5 +97,35 @@ Public Class MainFormTests
         Assert.True(form.IsDisposed)
         Assert.False(form.checkSoftware.Checked)
         Assert.False(File.Exists(Path.Combine(m_Media, "UpdateLog.txt")))
+    End Sub
+
+    <Fact>
+    Public Sub AnExceptionDuringTheUpdateIsWrittenToTheCrashLog()
+        ' A plain file where the German folder goes on the card makes the update throw.
+        PutOnMedia("Languages/de/", "Languages/de/de.txt")
+        File.WriteAllText("/SD Card/de", "")
+        ' The program runs on a thread of its own, with a message queue of its own. The keys are
+        ' pressed once the window is painted, inside its message handling, as a user's are.
+        Dim run As New Threading.Thread(Sub()
+                                            m_Form = New MainForm
+                                            Program.MainWindow = m_Form
+                                            AddHandler m_Form.Paint, Sub()
+                                                                         If m_Form.checkLanguages.Checked Then Return
+                                                                         Keypad.AnswerNextBox(Keys.J)
+                                                                         Try
+                                                                             Keypad.Press(m_Form, Keys.N, Keys.N, Keys.J, Keys.N, Keys.J)
+                                                                         Finally
+                                                                             m_Form.Close()
+                                                                         End Try
+                                                                     End Sub
+                                            ' Mono cannot start the file:// restart: that ends Main, and is the host's.
+                                            Record.Exception(AddressOf Program.Main)
+                                        End Sub)
+        run.Start()
+        run.Join()
+
+        Dim crashLog() As String = File.ReadAllLines(Path.Combine(m_Media, "UpdaterCrashLog.txt"))
+        Assert.InRange(Date.Parse(crashLog(0)), Date.UtcNow.AddMinutes(-1), Date.UtcNow)
+        Assert.Contains("System.IO.IOException", crashLog(1))
     End Sub
 End Class
