@@ -389,7 +389,7 @@ Public Class MainForm
 
             hmlUpdate.Focus()
         ElseIf UpKey(e.KeyCode) Then
-            hmlDontUpdate.Select()
+            hmlDontUpdate.Focus()
 
         ElseIf DownKey(e.KeyCode) Then
             ' Down moves to the first enabled checkbox in screen order. If none are enabled, it
@@ -654,7 +654,7 @@ Public Class MainForm
             End If
 
         ElseIf DownKey(e.KeyCode) Then
-            hmlDontUpdate.Select()
+            hmlDontUpdate.Focus()
         End If
 
     End Sub
