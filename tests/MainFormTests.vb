@@ -103,6 +103,7 @@ Public Class MainFormTests
     Public Sub AnExceptionDuringTheUpdateIsWrittenToTheCrashLog()
         ' A plain file where the German folder goes on the card makes the update throw.
         PutOnMedia("Languages/de/", "Languages/de/de.txt")
+        Directory.CreateDirectory("/SD Card")
         File.WriteAllText("/SD Card/de", "")
         ' The program runs on a thread of its own, with a message queue of its own. The keys are
         ' pressed once the window is painted, inside its message handling, as a user's are.
