@@ -96,10 +96,13 @@ Public Class CAlroVikV2
                 Program.MainWindow.AddItem("No CN.exe program found on update media")
                 Return True
             End If
+            ' The new program is copied beside the installed one first, so a copy that fails
+            ' leaves the installed program in place.
+            File.Copy(USBRootDir & EXE_NAME, SD_CARD & EXE_NAME & ".new", True)
             If File.Exists(SD_CARD & EXE_NAME) = True Then
                 File.Delete(SD_CARD & EXE_NAME)
             End If
-            File.Copy(USBRootDir & EXE_NAME, SD_CARD & EXE_NAME)
+            File.Move(SD_CARD & EXE_NAME & ".new", SD_CARD & EXE_NAME)
         Catch ex As Exception
             ' Any copy or delete failure ends the step with False, and later steps still run.
             Program.MainWindow.AddItem(ex.Message)

@@ -24,10 +24,11 @@ Public Class HotMenuLabel
         drawFormat.Alignment = StringAlignment.Near
         drawFormat.LineAlignment = StringAlignment.Near
         ' The text is inset 2 pixels from the left border.
-        gr.DrawString(Me.Text, TheFonts.Font8Bold, New SolidBrush(Color.Black), Me.ClientRectangle.X + 2, Me.ClientRectangle.Y, drawFormat)
+        gr.DrawString(Me.Text, TheFonts.Font8Bold, Brushes.Black, Me.ClientRectangle.X + 2, Me.ClientRectangle.Y, drawFormat)
+        drawFormat.Dispose()
         ' Subtracting 1 keeps the right and bottom edges inside the client area. A 100x20 control
         ' is outlined from 0,0 to 99,19.
-        gr.DrawRectangle(New Pen(Color.Black), Me.ClientRectangle.X, Me.ClientRectangle.Y, Me.ClientRectangle.Width - 1, Me.ClientRectangle.Height - 1)
+        gr.DrawRectangle(Pens.Black, Me.ClientRectangle.X, Me.ClientRectangle.Y, Me.ClientRectangle.Width - 1, Me.ClientRectangle.Height - 1)
     End Sub
 
     ''' <summary>

@@ -16,7 +16,8 @@ Public Class MainForm
     Private currentDomain As AppDomain = AppDomain.CurrentDomain
     ''' <summary>
     ''' Unhandled-exception handler for the whole AppDomain. It appends a UTC timestamp and the
-    ''' exception text to a crash log next to the executable, then starts the executable again.
+    ''' exception text to a crash log next to the executable, then, once the form has been created,
+    ''' starts the executable again.
     ''' </summary>
     Sub ErrorHandler(ByVal sender As Object, ByVal args As UnhandledExceptionEventArgs)
         Dim ex As Exception = CType(args.ExceptionObject, Exception)
@@ -26,7 +27,7 @@ Public Class MainForm
         ' Keep everything up to and including the last backslash, so "E:\Updater.exe" becomes
         ' "E:\".
         logfile = logfile.Substring(0, logfile.LastIndexOf(Path.DirectorySeparatorChar) + 1)
-        logfile = logfile & "\UpdaterCrashLog.txt"
+        logfile = logfile & "UpdaterCrashLog.txt"
 
         ' A failure to write the crash log is swallowed so that the Finally block still relaunches
         ' the updater.
@@ -38,12 +39,14 @@ Public Class MainForm
         Catch ex1 As Exception
         Finally
 
-            ' The restart runs whether or not the log was written. Each unhandled exception
-            ' therefore starts a fresh copy of the executable.
-            Dim StartPath As String = System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase
+            ' The restart runs whether or not the log was written. A crash before the form has
+            ' been created would recur in the fresh copy, so it starts none.
+            If Created Then
+                Dim StartPath As String = System.Reflection.Assembly.GetExecutingAssembly.GetName.CodeBase
 
-            Dim startInfo As New ProcessStartInfo(StartPath, "")
-            Process.Start(startInfo)
+                Dim startInfo As New ProcessStartInfo(StartPath, "")
+                Process.Start(startInfo)
+            End If
 
         End Try
 
@@ -83,7 +86,7 @@ Public Class MainForm
     End Property
     Public Sub New()
         ' Registered before InitializeComponent, so exceptions thrown while the form is being
-        ' built are also logged and trigger a restart.
+        ' built are also logged.
         AddHandler currentDomain.UnhandledException, AddressOf ErrorHandler
         InitializeComponent()
 

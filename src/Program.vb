@@ -39,9 +39,10 @@ Public Module Program
         Return False
     End Function
     Public Function ShowMessageBox(ByVal Title As String, ByVal Caption As String, Optional ByVal Type As UI.MessageBoxType = UI.MessageBoxType.YES_NO, Optional ByVal EnableCloseTimer As Boolean = True) As DialogResult
-        Dim MsgBox As UI.MessageBoxForm = New UI.MessageBoxForm(Title, Caption, Type, EnableCloseTimer)
+        Using MsgBox As UI.MessageBoxForm = New UI.MessageBoxForm(Title, Caption, Type, EnableCloseTimer)
 
-        Return MsgBox.ShowDialog()
+            Return MsgBox.ShowDialog()
+        End Using
     End Function
 
     Private Function GetExeFileVerson(ByRef name As String) As String

@@ -100,6 +100,14 @@ Public Class MainFormTests
     End Sub
 
     <Fact>
+    Public Sub ACrashWhileTheFormIsBuiltIsLoggedAndStartsNoCopy()
+        m_Form = New MainForm
+        ' A copy would fail the same way. Mono cannot start the file:// restart: an attempt throws.
+        m_Form.ErrorHandler(Nothing, New UnhandledExceptionEventArgs(New IOException(), True))
+        Assert.Contains("System.IO.IOException", File.ReadAllText(Path.Combine(m_Media, "UpdaterCrashLog.txt")))
+    End Sub
+
+    <Fact>
     Public Sub AnExceptionDuringTheUpdateIsWrittenToTheCrashLog()
         ' A plain file where the German folder goes on the card makes the update throw.
         PutOnMedia("Languages/de/", "Languages/de/de.txt")

@@ -76,6 +76,20 @@ Public Class UpdateTests
     End Sub
 
     <Fact>
+    Public Sub AProgramThatCannotBeReadFromTheMediaLeavesTheInstalledOneInPlace()
+        Put(m_Media, "CN.exe")
+        Put(Card, "CN.exe")
+        File.WriteAllText(Card & "CN.exe", "installed")
+        m_Form.checkSoftware.Checked = True
+
+        ' Held open with no sharing, the program on the media cannot be read.
+        Using held As New FileStream(m_Media & "CN.exe", FileMode.Open, FileAccess.ReadWrite, FileShare.None)
+            Assert.True(Update(Keys.J))
+        End Using
+        Assert.Equal("installed", File.ReadAllText(Card & "CN.exe"))
+    End Sub
+
+    <Fact>
     Public Sub LogsAreGrabbedXmlCopiedOverOlderCopiesLogsMovedOthersLeft()
         Put(Card, "X.XML", "CN.LOG.TXT", "NOTES.TXT")
         Put(m_Media, "Diagnostic Logs/X.XML")

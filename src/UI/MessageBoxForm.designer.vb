@@ -22,7 +22,8 @@ Partial Class MessageBoxForm
     Private Sub InitializeComponent()
         Me.txtCaption = New System.Windows.Forms.TextBox
         Me.lblTitle = New System.Windows.Forms.Label
-        Me.tmCloseTimer = New System.Windows.Forms.Timer
+        Me.components = New System.ComponentModel.Container
+        Me.tmCloseTimer = New System.Windows.Forms.Timer(Me.components)
         Me.SuspendLayout()
         '
         'txtCaption
