@@ -78,7 +78,6 @@ Public Class UpdateTests
     <Fact>
     Public Sub AProgramThatCannotBeReadFromTheMediaLeavesTheInstalledOneInPlace()
         Put(m_Media, "CN.exe")
-        Put(Card, "CN.exe")
         File.WriteAllText(Card & "CN.exe", "installed")
         m_Form.checkSoftware.Checked = True
 
