@@ -93,28 +93,28 @@ Public Class MainForm
 
         hmlDontUpdate = New HotMenuLabel
         hmlDontUpdate.Text = "Don't Update Now"
-        hmlDontUpdate.Width = MAX_LIST_ITEMS
+        hmlDontUpdate.Width = 50
         hmlDontUpdate.Size = New Size(115, 15)
 
-        hmlDontUpdate.Location = New Point(MAX_LIST_ITEMS, 25)
+        hmlDontUpdate.Location = New Point(50, 25)
         hmlDontUpdate.Name = "hmlDontUpdate"
         Controls.Add(hmlDontUpdate)
 
         hmlSelectAll = New HotMenuLabel
         hmlSelectAll.Text = "Select All"
-        hmlSelectAll.Width = MAX_LIST_ITEMS
+        hmlSelectAll.Width = 50
         hmlSelectAll.Size = New Size(115, 15)
 
-        hmlSelectAll.Location = New Point(MAX_LIST_ITEMS, 45)
+        hmlSelectAll.Location = New Point(50, 45)
         hmlSelectAll.Name = "hmlSelectAll"
         Controls.Add(hmlSelectAll)
 
         hmlUpdate = New HotMenuLabel
         hmlUpdate.Text = "Update"
-        hmlUpdate.Width = MAX_LIST_ITEMS
+        hmlUpdate.Width = 50
         hmlUpdate.Size = New Size(115, 15)
 
-        hmlUpdate.Location = New Point(MAX_LIST_ITEMS, 175)
+        hmlUpdate.Location = New Point(50, 175)
         hmlUpdate.Name = "hmlUpdate"
         Controls.Add(hmlUpdate)
 
