@@ -253,7 +253,7 @@ Public Class CAlroVikV2
             Program.MainWindow.AddItem("No Sound data found on update media")
             Return True
         End If
-        UpdateDirectory(USBRootDir & SOUNDS, SD_CARD & "Sounds\", True, True)
+        UpdateDirectory(USBRootDir & SOUNDS, SD_CARD & SOUNDS, True, True)
 
         Program.MainWindow.AddItem("Done")
 
