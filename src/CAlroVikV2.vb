@@ -351,16 +351,16 @@ Public Class CAlroVikV2
     End Function
 
     Public Function AlroVikProc() As Boolean
-        Dim Temp As String
+        Dim Question As String
 
-        Temp = Program.GetProgramVersion() & Chr(13) & Chr(10) & Program.GetCreateDate() & Chr(13) & Chr(10) & "Are you sure you want to run the Update program?"
+        Question = Program.GetProgramVersion() & vbCrLf & Program.GetCreateDate() & vbCrLf & "Are you sure you want to run the Update program?"
 
         ' Blocks with no timeout until the main window has focus, polling every 100 ms.
         While Not (Program.MainWindowHasFocus)
             Thread.Sleep(100)
         End While
 
-        If Program.ShowMessageBox("Update", Temp) <> DialogResult.Yes Then
+        If Program.ShowMessageBox("Update", Question) <> DialogResult.Yes Then
             Return False
         End If
 
