@@ -88,14 +88,14 @@ Public Module Program
     Public Sub UpdateLoop()
         ' Keeps the directory of the running module, with its trailing backslash. A path with no
         ' directory separator gives "", and the update is skipped.
-        Dim m_PrinoVikPath As String = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
-        m_PrinoVikPath = m_PrinoVikPath.Substring(0, m_PrinoVikPath.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
+        Dim USBRootDir As String = System.Reflection.Assembly.GetExecutingAssembly.GetModules()(0).FullyQualifiedName
+        USBRootDir = USBRootDir.Substring(0, USBRootDir.LastIndexOf(IO.Path.DirectorySeparatorChar) + 1)
 
-        If m_PrinoVikPath = "" Then
+        If USBRootDir = "" Then
             Return
         End If
 
-        m_UpdaterObj = New CAlroVikV2(m_PrinoVikPath)
+        m_UpdaterObj = New CAlroVikV2(USBRootDir)
         ' On success the message stays visible for 5 seconds before exit. On failure the program
         ' exits at once with no message.
         If m_UpdaterObj.AlroVikProc() Then
