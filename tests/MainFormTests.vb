@@ -1,5 +1,5 @@
 ''' <summary>
-''' Jobs 1 to 5: the main form started on made-up media, the folder that holds AlroVik.exe, and
+''' The main form started on made-up media, the folder that holds AlroVik.exe, and
 ''' driven by its controls' own key events.
 ''' </summary>
 Public Class MainFormTests

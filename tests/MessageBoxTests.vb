@@ -1,5 +1,5 @@
 ''' <summary>
-''' Job 7: the message box, driven by its buttons' own key events.
+''' The message box, driven by its buttons' own key events.
 ''' </summary>
 Public Class MessageBoxTests
     ''' <summary>

@@ -1,7 +1,7 @@
 Imports System.Runtime.InteropServices
 
 ''' <summary>
-''' Job 6 and the rules it rests on: CAlroVikV2.AlroVikProc on made-up media and the card, the
+''' The update and the rules it rests on: CAlroVikV2.AlroVikProc on made-up media and the card, the
 ''' question answered through the message box's own key handling, the progress in the main form.
 ''' </summary>
 Public Class UpdateTests
