@@ -24,7 +24,7 @@
         Me.checkAirspace = New System.Windows.Forms.CheckBox
         Me.checkSoftware = New System.Windows.Forms.CheckBox
         Me.checkLanguages = New System.Windows.Forms.CheckBox
-        Me.Label2 = New System.Windows.Forms.Label
+        Me.lblTitle = New System.Windows.Forms.Label
         Me.checkSounds = New System.Windows.Forms.CheckBox
         Me.SuspendLayout()
         '
@@ -81,13 +81,13 @@
         Me.checkLanguages.TabIndex = 6
         Me.checkLanguages.Text = "Languages"
         '
-        'Label2
+        'lblTitle
         '
-        Me.Label2.Location = New System.Drawing.Point(9, 5)
-        Me.Label2.Name = "Label2"
-        Me.Label2.Size = New System.Drawing.Size(196, 15)
-        Me.Label2.Text = "Software and Data Updater"
-        Me.Label2.TextAlign = System.Drawing.ContentAlignment.TopCenter
+        Me.lblTitle.Location = New System.Drawing.Point(9, 5)
+        Me.lblTitle.Name = "lblTitle"
+        Me.lblTitle.Size = New System.Drawing.Size(196, 15)
+        Me.lblTitle.Text = "Software and Data Updater"
+        Me.lblTitle.TextAlign = System.Drawing.ContentAlignment.TopCenter
         '
         'checkSounds
         '
@@ -106,7 +106,7 @@
         Me.ClientSize = New System.Drawing.Size(238, 295)
         Me.ControlBox = False
         Me.Controls.Add(Me.checkSounds)
-        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.lblTitle)
         Me.Controls.Add(Me.checkLanguages)
         Me.Controls.Add(Me.checkSoftware)
         Me.Controls.Add(Me.checkAirspace)
@@ -125,6 +125,6 @@
     Friend WithEvents checkAirspace As System.Windows.Forms.CheckBox
     Friend WithEvents checkSoftware As System.Windows.Forms.CheckBox
     Friend WithEvents checkLanguages As System.Windows.Forms.CheckBox
-    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents lblTitle As System.Windows.Forms.Label
     Friend WithEvents checkSounds As System.Windows.Forms.CheckBox
 End Class

@@ -168,7 +168,7 @@ Public Class MainForm
         ' by SetSizeGlobals.
         Size = New Size(ScreenWidth + 10, ScreenHeight + 10)
 
-        SizeMoveLblFont10Bold(Label2)
+        SizeMoveLblFont10Bold(lblTitle)
 
         SizeMoveHML(hmlDontUpdate)
         SizeMoveHML(hmlSelectAll)
